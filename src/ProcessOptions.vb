@@ -4,6 +4,8 @@ Public Class ProcessOptions
     Implements INotifyPropertyChanged
     
     Public Event PropertyChanged(ByVal obj As Object, ByVal e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
+    ' Mono's simple data binding follows this event rather than PropertyChanged.
+    Public Event input_fileChanged As EventHandler
     
     Public execname As String = "ap203check"
     Public execdesc As String = "AP203 Conformance Checker"
@@ -29,6 +31,7 @@ Public Class ProcessOptions
             End If
             ' Raised on every assignment, even when the value is unchanged.
             RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("input_file"))
+            RaiseEvent input_fileChanged(Me, EventArgs.Empty)
         End Set
     End Property
     

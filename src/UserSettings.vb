@@ -252,7 +252,7 @@ Module UserSettings
     End Function
 
 
-    Public Sub ConfigDialog(ByVal dlg As OpenFileDialog, fmts() As FileType)
+    Public Sub ConfigDialog(ByVal dlg As OpenFileDialog, ByVal ParamArray fmts() As FileType)
         dlg.CheckFileExists = True
         dlg.CheckPathExists = True
         dlg.AddExtension = True
@@ -282,7 +282,7 @@ Module UserSettings
         End If
     End Sub
 
-    Public Sub ConfigDialog(ByVal dlg As SaveFileDialog, fmts() As FileType)
+    Public Sub ConfigDialog(ByVal dlg As SaveFileDialog, ByVal ParamArray fmts() As FileType)
         dlg.AddExtension = True
 
         Dim flt As String = String.Empty
