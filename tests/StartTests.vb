@@ -1,16 +1,13 @@
 Imports Xunit
 
+' Starting the program and leaving it: the window, its saved layout.
 Public Class StartTests
     Public Sub New()
         ClearSettings()
     End Sub
 
     <Fact>
-    Public Sub StartShowsMainWindowAndRestoresLayout()
-        UserSettings.SaveDword("Forms\Main", "X", 120)
-        UserSettings.SaveDword("Forms\Main", "Y", 90)
-        UserSettings.SaveDword("Forms\Main", "Width", 700)
-        UserSettings.SaveDword("Forms\Main", "Height", 500)
+    Public Sub StartShowsMainWindow()
         Dim frm As Main = StartMain()
         Try
             ' The title is the entry assembly's: the test runner's here, the program's when it runs.
@@ -21,7 +18,40 @@ Public Class StartTests
             Assert.Equal(ap203checkgui.My.Resources.FilePrompt, frm.txtFile.Text)
             Assert.Equal("Start", frm.btnStart.Text)
             Assert.True(frm.btnClear.Visible)
-            Assert.Equal(New Rectangle(120, 90, 700, 500), frm.DesktopBounds)
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExitSavesLayoutThatNextStartRestores()
+        Dim frm As Main = StartMain()
+        frm.SetDesktopBounds(130, 95, 700, 520)
+        Pump(100)
+        frm.mnu_exit.PerformClick()
+        Assert.True(frm.IsDisposed)
+
+        frm = StartMain()
+        Try
+            Assert.Equal(New Rectangle(130, 95, 700, 520), frm.DesktopBounds)
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LayoutOffScreenOrTooSmallIsNotUsed()
+        UserSettings.SaveDword("Forms\Main", "X", 0)
+        UserSettings.SaveDword("Forms\Main", "Y", 0)
+        Dim frm As Main = StartMain()
+        Try
+            Assert.Equal(FormStartPosition.CenterParent, frm.StartPosition)
+            UserSettings.SaveDword("Forms\Main", "X", 50)
+            UserSettings.SaveDword("Forms\Main", "Y", 60)
+            UserSettings.SaveDword("Forms\Main", "Width", 100)
+            Dim size As Size = frm.Size
+            UserSettings.RestoreFormLayout(frm, "Main")
+            Assert.Equal(New Rectangle(50, 60, size.Width, size.Height), frm.DesktopBounds)
         Finally
             frm.Close()
         End Try

@@ -23,7 +23,15 @@ Module TestHelpers
         Return frm
     End Function
 
+    Private pending As New List(Of Windows.Forms.Timer)
+
+    ' Each test starts with no settings, and with no window or dialog answer left by another.
     Public Sub ClearSettings()
+        pending.ForEach(Sub(t) t.Dispose())
+        pending.Clear()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            f.Close()
+        Next f
         Registry.CurrentUser.DeleteSubKeyTree(UserSettings.AppRegPath, False)
         Directory.CreateDirectory(Work)
     End Sub
@@ -53,6 +61,7 @@ Module TestHelpers
     ' Runs act on the next modal dialog from inside its ShowDialog.
     Public Sub OnDialog(ByVal act As Action(Of Form))
         Dim t As New Windows.Forms.Timer With {.Interval = 100}
+        pending.Add(t)
         AddHandler t.Tick, Sub()
                                Dim dlg As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
                                If dlg Is Nothing Then Return
