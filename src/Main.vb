@@ -225,6 +225,9 @@ Public Class Main
 
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_print.Click
         If dlgPrint.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            ' Mono's preview leaves its own controller on the shared PrintDoc, which would keep
+            ' the job from the printer.
+            PrintDoc.PrintController = New System.Drawing.Printing.StandardPrintController
             PrintDoc.DocumentName = "Checking Results"
             PrintDoc.Print()
         End If

@@ -43,16 +43,28 @@ Public Class ResultsTests
         Return pages
     End Function
 
+    ' The jobs that CUPS holds.
+    Private Function PrinterJobs() As Integer
+        Dim lpstat As Process = Process.Start(New ProcessStartInfo("lpstat", "-W all -o") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim jobs As String = lpstat.StandardOutput.ReadToEnd()
+        lpstat.WaitForExit()
+        Return jobs.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
+    End Function
+
     <Fact>
-    Public Sub PrintPagesResultsToPrinter()
+    Public Sub PrintSendsPagedResultsToPrinterAfterPreview()
         Dim frm As Main = Checked()
         Try
             Dim pages As List(Of Integer) = CountPages(frm)
+            OnDialog(Sub(dlg) dlg.Close())
+            frm.mnu_preview.PerformClick()
+            Dim jobs As Integer = PrinterJobs()
             For n As Integer = 1 To 2
                 OnDialog(Sub(dlg) dlg.AcceptButton.PerformClick())
                 frm.mnu_print.PerformClick()
             Next n
-            Assert.Equal({1, 1}, pages)
+            Assert.Equal({1, 1, 1}, pages)
+            Assert.Equal(jobs + 2, PrinterJobs())
             Assert.Equal("Checking Results", CType(Field(frm, "_PrintDoc"), PrintDocument).DocumentName)
         Finally
             frm.Close()
