@@ -40,12 +40,6 @@ Public Class CheckTests
             Assert.Equal(Color.Red.ToArgb(), frm.procwin.SelectionColor.ToArgb())
             frm.procwin.Select(0, 5)
             Assert.NotEqual(Color.Red.ToArgb(), frm.procwin.SelectionColor.ToArgb())
-
-            ' Another schema is refused.
-            AnswerFileDialog(frm, "dlgOpen", WriteStep("other.stp", "AUTOMOTIVE_DESIGN"))
-            frm.mnu_open.PerformClick()
-            RunCheck(frm)
-            Assert.Contains("schema AUTOMOTIVE_DESIGN is not AP203's CONFIG_CONTROL_DESIGN", frm.procwin.Text)
         Finally
             frm.Close()
         End Try

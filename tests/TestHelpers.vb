@@ -82,10 +82,10 @@ Module TestHelpers
                  End Sub)
     End Sub
 
-    Public Function WriteStep(ByVal name As String, Optional ByVal schema As String = "CONFIG_CONTROL_DESIGN", Optional ByVal extra As String = "") As String
+    Public Function WriteStep(ByVal name As String, Optional ByVal extra As String = "") As String
         Dim fn As String = Path.Combine(Work, name)
         File.WriteAllText(fn, "ISO-10303-21;" & vbLf & "HEADER;" & vbLf &
-            "FILE_SCHEMA(('" & schema & "'));" & vbLf & "ENDSEC;" & vbLf & "DATA;" & vbLf &
+            "FILE_SCHEMA(('CONFIG_CONTROL_DESIGN'));" & vbLf & "ENDSEC;" & vbLf & "DATA;" & vbLf &
             "#1=PRODUCT_CONTEXT('',#2,'mechanical');" & vbLf &
             "#2=APPLICATION_CONTEXT('configuration controlled 3D designs');" & vbLf & extra &
             "ENDSEC;" & vbLf & "END-ISO-10303-21;" & vbLf)
