@@ -157,7 +157,7 @@ Module UserSettings
             frm.StartPosition = FormStartPosition.CenterParent
         Else
             frm.StartPosition = FormStartPosition.Manual
-            frm.SetDesktopBounds(x, y, wid, hgt)
+            frm.SetBounds(x, y, wid, hgt)
         End If
     End Sub
 

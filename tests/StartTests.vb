@@ -26,14 +26,14 @@ Public Class StartTests
     <Fact>
     Public Sub ExitSavesLayoutThatNextStartRestores()
         Dim frm As Main = StartMain()
-        frm.SetDesktopBounds(130, 95, 700, 520)
+        frm.Bounds = New Rectangle(130, 95, 700, 520)
         Pump(100)
         frm.mnu_exit.PerformClick()
         Assert.True(frm.IsDisposed)
 
         frm = StartMain()
         Try
-            Assert.Equal(New Rectangle(130, 95, 700, 520), frm.DesktopBounds)
+            Assert.Equal(New Rectangle(130, 95, 700, 520), frm.Bounds)
         Finally
             frm.Close()
         End Try
@@ -51,7 +51,7 @@ Public Class StartTests
             UserSettings.SaveDword("Forms\Main", "Width", 100)
             Dim size As Size = frm.Size
             UserSettings.RestoreFormLayout(frm, "Main")
-            Assert.Equal(New Rectangle(50, 60, size.Width, size.Height), frm.DesktopBounds)
+            Assert.Equal(New Rectangle(50, 60, size.Width, size.Height), frm.Bounds)
         Finally
             frm.Close()
         End Try
