@@ -245,9 +245,7 @@ Public Class ProcessText
 
         ' Non-Zero wp forces rendering
 
-        Dim wpar As New IntPtr
-        wpar = IntPtr.Zero
-        wpar = New IntPtr(1)
+        Dim wpar As New IntPtr(1)
 
         ' Allocate memory for the FORMATRANGE structure and
         ' copy the contents of the FORMATRANGE structure to
@@ -255,16 +253,12 @@ Public Class ProcessText
         ' Must be done because lParam must point
         ' to a FORMATRANGE structure
 
-        Dim lpar As New IntPtr
-        lpar = IntPtr.Zero
-        lpar = Marshal.AllocCoTaskMem(Marshal.SizeOf(fr))
+        Dim lpar As IntPtr = Marshal.AllocCoTaskMem(Marshal.SizeOf(fr))
         Marshal.StructureToPtr(fr, lpar, False)
 
         ' Send the actual Win32 message
 
-        Dim res As New IntPtr
-        res = IntPtr.Zero
-        res = SendMessage(Handle, EM_FORMATRANGE, wpar, lpar)
+        Dim res As IntPtr = SendMessage(Handle, EM_FORMATRANGE, wpar, lpar)
 
         ' Free allocated memory
 

@@ -134,10 +134,10 @@ Module UserSettings
         If frm_name = "" Then frm_name = frm.Text
         ' Missing values read back as -99, which the screen test below treats as an unusable
         ' position.
-        Dim x As Integer = CInt(QueryDword("Forms\" & frm_name, "X", -99))
-        Dim y As Integer = CInt(QueryDword("Forms\" & frm_name, "Y", -99))
-        Dim wid As Integer = CInt(QueryDword("Forms\" & frm_name, "Width", -99))
-        Dim hgt As Integer = CInt(QueryDword("Forms\" & frm_name, "Height", -99))
+        Dim x As Integer = QueryDword("Forms\" & frm_name, "X", -99)
+        Dim y As Integer = QueryDword("Forms\" & frm_name, "Y", -99)
+        Dim wid As Integer = QueryDword("Forms\" & frm_name, "Width", -99)
+        Dim hgt As Integer = QueryDword("Forms\" & frm_name, "Height", -99)
         Dim center_it As Boolean = True
         ' The saved corner must lie strictly inside some screen's working area and at least 10
         ' pixels short of its right and bottom edges; otherwise the form is centred. A corner
