@@ -16,12 +16,9 @@ Public Class ProcessText
 
     Public Sub New()
         MyBase.New()
-        batch_timer = New System.Timers.Timer(250)
         batch_timer.Enabled = False
         batch_timer.SynchronizingObject = Me
         AddHandler batch_timer.Elapsed, AddressOf BatchUpdate
-        batch_stdout_sb = New StringBuilder
-        batch_stderr_sb = New StringBuilder
     End Sub
 
     ReadOnly Property Running() As Boolean
@@ -128,7 +125,6 @@ Public Class ProcessText
             Else
                 batch_stderr_sb.Append([txt])
                 batch_stderr_sb.AppendLine()
-                If Not batch_timer.Enabled Then batch_timer.Enabled = True
             End If
             If Not batch_timer.Enabled Then batch_timer.Enabled = True
         End If
