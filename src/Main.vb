@@ -223,7 +223,7 @@ Public Class Main
         e.HasMorePages = checkPrint < procwin.TextLength
     End Sub
 
-    Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_print.Click
+    Private Sub Print_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_print.Click
         If dlgPrint.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' Mono's preview leaves its own controller on the shared PrintDoc, which would keep
             ' the job from the printer.
@@ -233,7 +233,7 @@ Public Class Main
         End If
     End Sub
 
-    Private Sub btnPrintPreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_preview.Click
+    Private Sub PrintPreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_preview.Click
         dlgPrintPreview.ShowDialog()
     End Sub
 
@@ -253,12 +253,12 @@ Public Class Main
         MruMenu.SetFirstFile(number)
     End Sub
 
-    Private Sub NavItem_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFile.Leave
+    Private Sub txtFile_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFile.Leave
         ' Clearing the flag makes the next entry select all again.
         txtFileFocused = False
     End Sub
 
-    Private Sub nav_text_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFile.GotFocus
+    Private Sub txtFile_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFile.GotFocus
         ' This runs only for keyboard focus. A mouse click is handled in MouseUp instead, because
         ' the click would otherwise move the caret and undo the selection.
         If Control.MouseButtons = Windows.Forms.MouseButtons.None Then
@@ -267,7 +267,7 @@ Public Class Main
         End If
     End Sub
 
-    Private Sub nav_text_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtFile.MouseUp
+    Private Sub txtFile_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtFile.MouseUp
         ' Only the first click after entering selects all. A drag selection (SelectionLength > 0)
         ' is kept.
         If Not txtFileFocused And txtFile.SelectionLength = 0 Then
